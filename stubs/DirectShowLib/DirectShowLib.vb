@@ -119,16 +119,20 @@ Public Class DsDevice
     Public ReadOnly Property Name As String
     Public ReadOnly Property DevicePath As String
     Public ReadOnly Property Mon As DeviceMoniker
-    Friend Focus, BacklightMin, BacklightMax, BacklightDefault, Backlight As Integer?
-    Friend FocusFlags As CameraControlFlags
-    Friend BacklightFlags As VideoProcAmpFlags = VideoProcAmpFlags.Manual
+    Friend Focus, Backlight As CameraSetting
+    Friend BacklightMin, BacklightMax, BacklightDefault As Integer
 
     Private Sub New(f As String())
         Name = f(0)
         DevicePath = f(1)
         Mon = New DeviceMoniker(Me)
-        If f(2) <> "" Then Focus = CInt(f(2)) : FocusFlags = [Enum].Parse(GetType(CameraControlFlags), f(3))
-        If f(4) <> "" Then BacklightMin = CInt(f(4)) : BacklightMax = CInt(f(5)) : Backlight = CInt(f(6)) : BacklightDefault = Backlight
+        If f(2) <> "" Then Focus = New CameraSetting With {.Value = CInt(f(2)), .Flags = [Enum].Parse(GetType(CameraControlFlags), f(3))}
+        If f(4) <> "" Then
+            BacklightMin = CInt(f(4))
+            BacklightMax = CInt(f(5))
+            BacklightDefault = CInt(f(6))
+            Backlight = New CameraSetting With {.Value = BacklightDefault, .Flags = VideoProcAmpFlags.Manual}
+        End If
     End Sub
 
     Public Shared Function GetDevicesOfCat(category As Guid) As DsDevice()
@@ -172,49 +176,51 @@ Friend Class CameraFilter
         Me.Device = device
     End Sub
 
-    Private Sub Report(prop As Object, value As Integer, flags As Object)
+    Private Function Read(setting As CameraSetting, ByRef value As Integer, ByRef flags As Integer) As Integer
+        If setting Is Nothing Then Return E_PROP_ID_UNSUPPORTED
+        value = setting.Value
+        flags = setting.Flags
+        Return 0
+    End Function
+
+    Private Function Write(setting As CameraSetting, prop As Object, value As Integer, flags As Object) As Integer
+        If setting Is Nothing Then Return E_PROP_ID_UNSUPPORTED
+        setting.Value = value
+        setting.Flags = flags
         Console.Error.WriteLine("{0}: {1} = {2} ({3})", Device.Name, prop, value, flags)
-    End Sub
+        Return 0
+    End Function
 
     Public Function GetFocus(prop As CameraControlProperty, ByRef lValue As Integer, ByRef flags As CameraControlFlags) As Integer Implements IAMCameraControl.Get
-        If Not Device.Focus.HasValue Then Return E_PROP_ID_UNSUPPORTED
-        lValue = Device.Focus.Value
-        flags = Device.FocusFlags
-        Return 0
+        Return Read(Device.Focus, lValue, flags)
     End Function
 
     Public Function SetFocus(prop As CameraControlProperty, lValue As Integer, flags As CameraControlFlags) As Integer Implements IAMCameraControl.Set
-        If Not Device.Focus.HasValue Then Return E_PROP_ID_UNSUPPORTED
-        Device.Focus = lValue
-        Device.FocusFlags = flags
-        Report(prop, lValue, flags)
-        Return 0
+        Return Write(Device.Focus, prop, lValue, flags)
     End Function
 
     Public Function GetRange(prop As VideoProcAmpProperty, ByRef pMin As Integer, ByRef pMax As Integer, ByRef pSteppingDelta As Integer, ByRef pDefault As Integer, ByRef pCapsFlags As VideoProcAmpFlags) As Integer Implements IAMVideoProcAmp.GetRange
-        If Not Device.Backlight.HasValue Then Return E_PROP_ID_UNSUPPORTED
-        pMin = Device.BacklightMin.Value
-        pMax = Device.BacklightMax.Value
+        If Device.Backlight Is Nothing Then Return E_PROP_ID_UNSUPPORTED
+        pMin = Device.BacklightMin
+        pMax = Device.BacklightMax
         pSteppingDelta = 1
-        pDefault = Device.BacklightDefault.Value
+        pDefault = Device.BacklightDefault
         pCapsFlags = VideoProcAmpFlags.Manual
         Return 0
     End Function
 
     Public Function GetBacklight(prop As VideoProcAmpProperty, ByRef lValue As Integer, ByRef flags As VideoProcAmpFlags) As Integer Implements IAMVideoProcAmp.Get
-        If Not Device.Backlight.HasValue Then Return E_PROP_ID_UNSUPPORTED
-        lValue = Device.Backlight.Value
-        flags = Device.BacklightFlags
-        Return 0
+        Return Read(Device.Backlight, lValue, flags)
     End Function
 
     Public Function SetBacklight(prop As VideoProcAmpProperty, lValue As Integer, flags As VideoProcAmpFlags) As Integer Implements IAMVideoProcAmp.Set
-        If Not Device.Backlight.HasValue Then Return E_PROP_ID_UNSUPPORTED
-        Device.Backlight = lValue
-        Device.BacklightFlags = flags
-        Report(prop, lValue, flags)
-        Return 0
+        Return Write(Device.Backlight, prop, lValue, flags)
     End Function
+End Class
+
+''' <summary>One control of a camera: its value and mode. A camera that lacks the control has none.</summary>
+Friend Class CameraSetting
+    Friend Value, Flags As Integer
 End Class
 
 ''' <summary>What New FilterGraph() wraps: the filters added to it and a stand-in video renderer.</summary>
