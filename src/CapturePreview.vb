@@ -10,12 +10,12 @@ Public Class CapturePreview
     Private mediaControl As IMediaControl
 
     Public Sub StartPreview(devicePath As String, previewBox As PictureBox)
+        Dim capBuilder As ICaptureGraphBuilder2 = Nothing
+        Dim sourceFilter As IBaseFilter = Nothing
         Try
             graph = New FilterGraph()
-            Dim capBuilder As ICaptureGraphBuilder2 = New CaptureGraphBuilder2()
+            capBuilder = New CaptureGraphBuilder2()
             capBuilder.SetFiltergraph(CType(graph, IGraphBuilder))
-
-            Dim sourceFilter As IBaseFilter = Nothing
 
             ' Matching on DevicePath rather than Name keeps two cameras of the same model apart.
             For Each device As DsDevice In DsDevice.GetDevicesOfCat(FilterCategory.VideoInputDevice)
@@ -51,6 +51,11 @@ Public Class CapturePreview
         Catch ex As Exception
             ' Errors stop here, so the caller's own Catch never sees them.
             MessageBox.Show("プレビュー失敗: " & ex.Message)
+        Finally
+            ' The graph keeps its own reference to the source filter, so only the graph stays held
+            ' until StopPreview.
+            If sourceFilter IsNot Nothing Then Marshal.ReleaseComObject(sourceFilter)
+            If capBuilder IsNot Nothing Then Marshal.ReleaseComObject(capBuilder)
         End Try
     End Sub
 

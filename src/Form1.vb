@@ -46,7 +46,10 @@ Public Class Form1
         path.CloseAllFigures()
 
         ' フォームのリージョンを設定して、角丸の形状を作る
+        Dim oldRegion As Region = Me.Region
         Me.Region = New Region(path)
+        If oldRegion IsNot Nothing Then oldRegion.Dispose()
+        path.Dispose()
     End Sub
 
     ' フォームをドラッグ可能にする
@@ -155,6 +158,7 @@ Public Class Form1
 
             If filter Is Nothing Then
                 lblStatus.Text = "カメラが見つかりません"
+                Marshal.ReleaseComObject(graph)
                 Exit Sub
             End If
 
@@ -251,7 +255,7 @@ Public Class Form1
             End If
         Next
 
-        If filter Is Nothing Then Exit Sub
+        If filter Is Nothing Then Marshal.ReleaseComObject(builder) : Marshal.ReleaseComObject(graph) : Exit Sub
 
         graph.AddFilter(filter, "Source")
 
@@ -276,6 +280,8 @@ Public Class Form1
             End If
         End If
 
+        Marshal.ReleaseComObject(filter)
+        Marshal.ReleaseComObject(builder)
         Marshal.ReleaseComObject(graph)
     End Sub
     Private Sub LoadBacklightCompensation(devicePath As String)
@@ -291,7 +297,7 @@ Public Class Form1
             End If
         Next
 
-        If filter Is Nothing Then graph = Nothing : Exit Sub
+        If filter Is Nothing Then Marshal.ReleaseComObject(builder) : Marshal.ReleaseComObject(graph) : Exit Sub
 
         graph.AddFilter(filter, "Source")
 
@@ -329,6 +335,8 @@ Public Class Form1
             lblBacklightValue.Text = "N/A"
         End If
 
+        Marshal.ReleaseComObject(filter)
+        Marshal.ReleaseComObject(builder)
         Marshal.ReleaseComObject(graph)
     End Sub
     ''' <summary>
@@ -354,7 +362,7 @@ Public Class Form1
                 End If
             Next
 
-            If filter Is Nothing Then Exit Sub
+            If filter Is Nothing Then Marshal.ReleaseComObject(builder) : Marshal.ReleaseComObject(graph) : Exit Sub
 
             graph.AddFilter(filter, "Source")
 
@@ -371,6 +379,8 @@ Public Class Form1
                 End If
             End If
 
+            Marshal.ReleaseComObject(filter)
+            Marshal.ReleaseComObject(builder)
             Marshal.ReleaseComObject(graph)
         Catch ex As Exception
             lblBacklightValue.Text = "エラー"
