@@ -15,7 +15,7 @@ Public Class CapturePreview
         Try
             graph = New FilterGraph()
             capBuilder = New CaptureGraphBuilder2()
-            capBuilder.SetFiltergraph(CType(graph, IGraphBuilder))
+            capBuilder.SetFiltergraph(graph)
 
             ' Matching on DevicePath rather than Name keeps two cameras of the same model apart.
             For Each device As DsDevice In DsDevice.GetDevicesOfCat(FilterCategory.VideoInputDevice)
