@@ -26,8 +26,8 @@ Public Class Form1
     End Sub
     ' Form1の角を丸くする
     Private Sub Form1_Paint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles Me.Paint
-        ' 角を丸くする半径（ピクセル単位）
-        Dim radius As Integer = 20
+        ' 角の円弧の直径（ピクセル単位）
+        Dim diameter As Integer = 20
 
         ' 丸い角を持つ矩形を作成
         Dim path As New GraphicsPath()
@@ -36,12 +36,10 @@ Public Class Form1
         Dim rect As Rectangle = New Rectangle(0, 0, Me.Width, Me.Height)
 
         ' 各角を円形にする
-        path.AddArc(rect.X, rect.Y, radius, radius, 180, 90) ' 左上
-        ' The arc box is radius by radius (20 by 20), so each corner curve has a 10 px radius;
-        ' with Width 336 this arc starts at x = 316.
-        path.AddArc(rect.Right - radius, rect.Y, radius, radius, 270, 90) ' 右上
-        path.AddArc(rect.Right - radius, rect.Bottom - radius, radius, radius, 0, 90) ' 右下
-        path.AddArc(rect.X, rect.Bottom - radius, radius, radius, 90, 90) ' 左下
+        path.AddArc(rect.X, rect.Y, diameter, diameter, 180, 90) ' 左上
+        path.AddArc(rect.Right - diameter, rect.Y, diameter, diameter, 270, 90) ' 右上
+        path.AddArc(rect.Right - diameter, rect.Bottom - diameter, diameter, diameter, 0, 90) ' 右下
+        path.AddArc(rect.X, rect.Bottom - diameter, diameter, diameter, 90, 90) ' 左下
         ' Straight edges join the four arcs into one closed shape.
         path.CloseAllFigures()
 
