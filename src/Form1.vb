@@ -303,9 +303,9 @@ Public Class Form1
         If proc IsNot Nothing Then
             Dim val As Integer
             Dim flag As VideoProcAmpFlags
-            Dim min, max, step_, defVal As Integer
+            Dim min, max, stepDelta, defVal As Integer
 
-            Dim hr = proc.GetRange(VideoProcAmpProperty.BacklightCompensation, min, max, step_, defVal, flag)
+            Dim hr = proc.GetRange(VideoProcAmpProperty.BacklightCompensation, min, max, stepDelta, defVal, flag)
             If hr = 0 Then
                 ' Minimum is set before Maximum, and both are set before Value, because a Value
                 ' outside Minimum..Maximum throws.
