@@ -28,13 +28,13 @@ Partial Class Form1
         Me.btnOpenSettings = New System.Windows.Forms.Button()
         Me.lblStatus = New System.Windows.Forms.Label()
         Me.PictureBox1 = New System.Windows.Forms.PictureBox()
-        Me.Button1 = New System.Windows.Forms.Button()
-        Me.Button2 = New System.Windows.Forms.Button()
-        Me.Button3 = New System.Windows.Forms.Button()
+        Me.btnClose = New System.Windows.Forms.Button()
+        Me.btnMinimize = New System.Windows.Forms.Button()
+        Me.btnFocusSink = New System.Windows.Forms.Button()
         Me.SelectOK = New System.Windows.Forms.Button()
         Me.hScrollBacklightCompensation = New System.Windows.Forms.HScrollBar()
         Me.lblBacklightValue = New System.Windows.Forms.Label()
-        Me.Label1 = New System.Windows.Forms.Label()
+        Me.lblBacklightCaption = New System.Windows.Forms.Label()
         CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
@@ -94,32 +94,32 @@ Partial Class Form1
         Me.PictureBox1.TabIndex = 4
         Me.PictureBox1.TabStop = False
         '
-        'Button1
+        'btnClose
         '
-        Me.Button1.Location = New System.Drawing.Point(296, 6)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(25, 21)
-        Me.Button1.TabIndex = 5
-        Me.Button1.Text = "x"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.btnClose.Location = New System.Drawing.Point(296, 6)
+        Me.btnClose.Name = "btnClose"
+        Me.btnClose.Size = New System.Drawing.Size(25, 21)
+        Me.btnClose.TabIndex = 5
+        Me.btnClose.Text = "x"
+        Me.btnClose.UseVisualStyleBackColor = True
         '
-        'Button2
+        'btnMinimize
         '
-        Me.Button2.Location = New System.Drawing.Point(265, 6)
-        Me.Button2.Name = "Button2"
-        Me.Button2.Size = New System.Drawing.Size(25, 21)
-        Me.Button2.TabIndex = 6
-        Me.Button2.Text = "_"
-        Me.Button2.UseVisualStyleBackColor = True
+        Me.btnMinimize.Location = New System.Drawing.Point(265, 6)
+        Me.btnMinimize.Name = "btnMinimize"
+        Me.btnMinimize.Size = New System.Drawing.Size(25, 21)
+        Me.btnMinimize.TabIndex = 6
+        Me.btnMinimize.Text = "_"
+        Me.btnMinimize.UseVisualStyleBackColor = True
         '
-        'Button3
+        'btnFocusSink
         '
-        Me.Button3.Location = New System.Drawing.Point(-100, 44)
-        Me.Button3.Name = "Button3"
-        Me.Button3.Size = New System.Drawing.Size(25, 23)
-        Me.Button3.TabIndex = 7
-        Me.Button3.Text = "Button3"
-        Me.Button3.UseVisualStyleBackColor = True
+        Me.btnFocusSink.Location = New System.Drawing.Point(-100, 44)
+        Me.btnFocusSink.Name = "btnFocusSink"
+        Me.btnFocusSink.Size = New System.Drawing.Size(25, 23)
+        Me.btnFocusSink.TabIndex = 7
+        Me.btnFocusSink.Text = "Button3"
+        Me.btnFocusSink.UseVisualStyleBackColor = True
         '
         'SelectOK
         '
@@ -153,16 +153,16 @@ Partial Class Form1
         Me.lblBacklightValue.TextAlign = System.Drawing.ContentAlignment.BottomLeft
         Me.lblBacklightValue.Visible = False
         '
-        'Label1
+        'lblBacklightCaption
         '
-        Me.Label1.BackColor = System.Drawing.Color.Gainsboro
-        Me.Label1.Location = New System.Drawing.Point(126, 29)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(53, 20)
-        Me.Label1.TabIndex = 11
-        Me.Label1.Text = "逆光補正"
-        Me.Label1.TextAlign = System.Drawing.ContentAlignment.BottomLeft
-        Me.Label1.Visible = False
+        Me.lblBacklightCaption.BackColor = System.Drawing.Color.Gainsboro
+        Me.lblBacklightCaption.Location = New System.Drawing.Point(126, 29)
+        Me.lblBacklightCaption.Name = "lblBacklightCaption"
+        Me.lblBacklightCaption.Size = New System.Drawing.Size(53, 20)
+        Me.lblBacklightCaption.TabIndex = 11
+        Me.lblBacklightCaption.Text = "逆光補正"
+        Me.lblBacklightCaption.TextAlign = System.Drawing.ContentAlignment.BottomLeft
+        Me.lblBacklightCaption.Visible = False
         '
         'Form1
         '
@@ -170,14 +170,14 @@ Partial Class Form1
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.Color.Gainsboro
         Me.ClientSize = New System.Drawing.Size(336, 92)
-        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.lblBacklightCaption)
         Me.Controls.Add(Me.lblBacklightValue)
         Me.Controls.Add(Me.hScrollBacklightCompensation)
         Me.Controls.Add(Me.chkAutoFocus)
         Me.Controls.Add(Me.SelectOK)
-        Me.Controls.Add(Me.Button3)
-        Me.Controls.Add(Me.Button2)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.btnFocusSink)
+        Me.Controls.Add(Me.btnMinimize)
+        Me.Controls.Add(Me.btnClose)
         Me.Controls.Add(Me.PictureBox1)
         Me.Controls.Add(Me.btnOpenSettings)
         Me.Controls.Add(Me.comboCameras)
@@ -198,11 +198,11 @@ Partial Class Form1
     Friend WithEvents btnOpenSettings As Button
     Friend WithEvents lblStatus As Label
     Friend WithEvents PictureBox1 As PictureBox
-    Friend WithEvents Button1 As Button
-    Friend WithEvents Button2 As Button
-    Friend WithEvents Button3 As Button
+    Friend WithEvents btnClose As Button
+    Friend WithEvents btnMinimize As Button
+    Friend WithEvents btnFocusSink As Button
     Friend WithEvents SelectOK As Button
     Friend WithEvents hScrollBacklightCompensation As HScrollBar
     Friend WithEvents lblBacklightValue As Label
-    Friend WithEvents Label1 As Label
+    Friend WithEvents lblBacklightCaption As Label
 End Class

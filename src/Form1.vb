@@ -203,14 +203,14 @@ Public Class Form1
     End Class
 
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click
         Application.Exit()
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
-        ' Button3 sits off-screen at x = -100, so giving it focus takes focus away from every
+    Private Sub btnMinimize_Click(sender As Object, e As EventArgs) Handles btnMinimize.Click
+        ' btnFocusSink sits off-screen at x = -100, so giving it focus takes focus away from every
         ' visible control.
-        Button3.Focus()
+        btnFocusSink.Focus()
         Me.WindowState = FormWindowState.Minimized
     End Sub
 
@@ -234,11 +234,11 @@ Public Class Form1
         LoadBacklightCompensation(selected.DevicePath)
         hScrollBacklightCompensation.Visible = True
         chkAutoFocus.Visible = True
-        Label1.Visible = True
+        lblBacklightCaption.Visible = True
         lblBacklightValue.Visible = True
         ' The form shrinks from its designer height of 92 to 58, cutting off the selection row.
         Me.Height = 58
-        Button3.Focus()
+        btnFocusSink.Focus()
     End Sub
     Private Sub LoadCurrentAutoFocusState(devicePath As String)
         Dim graph = DirectCast(New FilterGraph(), IFilterGraph2)

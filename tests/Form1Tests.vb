@@ -53,18 +53,18 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub MinimizeButtonMinimizesAndLeavesTheFocusOffScreen()
-        form.Button2.PerformClick()
+        form.btnMinimize.PerformClick()
         For i = 1 To 50
             Application.DoEvents()
             Threading.Thread.Sleep(20)
         Next
         Assert.Equal(FormWindowState.Minimized, form.WindowState)
-        Assert.Same(form.Button3, form.ActiveControl)
+        Assert.Same(form.btnFocusSink, form.ActiveControl)
     End Sub
 
     <Fact>
     Public Sub CloseButtonEndsTheProgram()
-        form.Button1.PerformClick()
+        form.btnClose.PerformClick()
         Assert.True(form.IsDisposed)
     End Sub
 
